@@ -55,14 +55,15 @@ Public Class Site
         P.WaitForExit()
     End Sub
 
-    ''' <summary>Runs SQL on the copy's database with sqlite3.</summary>
-    Public Sub Sql(ByVal Statement As String)
-        Dim Start As New ProcessStartInfo("sqlite3", """" & Path.Combine(Folder, "App_Data", "welriro.db") & """") With {.UseShellExecute = False, .RedirectStandardInput = True}
+    ''' <summary>Runs SQL on the copy's database with sqlite3 and returns what it prints.</summary>
+    Public Function Sql(ByVal Statement As String) As String
+        Dim Start As New ProcessStartInfo("sqlite3", """" & Path.Combine(Folder, "App_Data", "welriro.db") & """") With {.UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True}
         Dim P As Process = Process.Start(Start)
         P.StandardInput.Write(Statement)
         P.StandardInput.Close()
+        Sql = P.StandardOutput.ReadToEnd().Trim
         P.WaitForExit()
-    End Sub
+    End Function
 
     Public Function [Get](ByVal Page As String) As String
         Return Send(New HttpRequestMessage(HttpMethod.Get, New Uri(Url, Page)))
@@ -115,8 +116,9 @@ Public Class Site
         Dim Response As HttpResponseMessage = Client.SendAsync(Request).Result
         Url = Request.RequestUri
         If Response.StatusCode = HttpStatusCode.Found Then
-            ' The site sends Chinese text in Location as UTF-8, as browsers read it.
-            Dim Location As String = Response.Headers.GetValues("Location").First
+            ' The site sends Chinese text in Location as raw UTF-8, which browsers read as such; Mono
+            ' hands it back read as Latin-1 and percent-escaped.
+            Dim Location As String = Uri.UnescapeDataString(Response.Headers.GetValues("Location").First)
             Location = Text.Encoding.UTF8.GetString(Text.Encoding.GetEncoding("ISO-8859-1").GetBytes(Location))
             Return [Get](New Uri(Url, Location).AbsoluteUri)
         End If
