@@ -314,7 +314,7 @@ Public Class A_UserInfo_aspx
     '转到选定的页面
     Private Sub DDLGoPage_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DDLGoPage.SelectedIndexChanged
         ' Session keys ignore case, so this reads the value stored as "SqlStr_UserList".
-        If Session("SQLSTR_UserList") Is Nothing Then Response.Redirect("Error.aspx?ErrorMSG=页面过期，请重新登录！")
+        If Session("SQLSTR_UserList") Is Nothing Then Response.Redirect("A_Error.aspx?ErrorMSG=页面过期，请重新登录！")
 
         Dim da As OleDb.OleDbDataAdapter
         da = New OleDb.OleDbDataAdapter(Session("SQLSTR_UserList"), Conn)
@@ -328,7 +328,7 @@ Public Class A_UserInfo_aspx
 
     '分页
     Sub dgChange(ByVal obj As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs)
-        If Session("SQLSTR_UserList") Is Nothing Then Response.Redirect("Error.aspx?ErrorMSG=页面过期，请重新登录！")
+        If Session("SQLSTR_UserList") Is Nothing Then Response.Redirect("A_Error.aspx?ErrorMSG=页面过期，请重新登录！")
 
         Dim da As OleDb.OleDbDataAdapter
         da = New OleDb.OleDbDataAdapter(Session("SQLSTR_UserList"), Conn)

@@ -84,7 +84,7 @@ Public Class Site
             If Field.Groups(1).Value = "select" Then
                 Dim Options As MatchCollection = Regex.Matches(Field.Groups(3).Value, "<option([^>]*)>")
                 Dim Chosen = Options.Cast(Of Match).FirstOrDefault(Function(O) O.Groups(1).Value.Contains("selected"))
-                If Chosen Is Nothing AndAlso Options.Count > 0 Then Chosen = Options(0)
+                If Chosen Is Nothing AndAlso Options.Count > 0 AndAlso Attr(Attributes, "size") Is Nothing Then Chosen = Options(0)
                 If Chosen Is Nothing Then Continue For
                 Value = Attr(Chosen.Groups(1).Value, "value")
             ElseIf Field.Groups(1).Value = "textarea" Then
