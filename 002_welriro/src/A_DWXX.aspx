@@ -1,4 +1,4 @@
-<%@ Page Inherits="welriro.A_dwxx" %>
+<%@ Page AutoEventWireup="false" Inherits="welriro.A_dwxx" %>
 <html>
 <head><title>单位信息编辑</title></head>
 <body>

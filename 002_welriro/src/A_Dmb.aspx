@@ -1,4 +1,4 @@
-<%@ Page Inherits="welriro.A_Dmb" %>
+<%@ Page AutoEventWireup="false" Inherits="welriro.A_Dmb" %>
 <html>
 <head><title>代码表维护</title></head>
 <body>

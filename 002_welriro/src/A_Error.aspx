@@ -1,4 +1,4 @@
-<%@ Page Inherits="welriro.A_Error" %>
+<%@ Page AutoEventWireup="false" Inherits="welriro.A_Error" %>
 <html>
 <head><title>出错了</title></head>
 <body>

@@ -1,4 +1,4 @@
-<%@ Page Inherits="welriro.A_Reg" %>
+<%@ Page AutoEventWireup="false" Inherits="welriro.A_Reg" %>
 <html>
 <head><title>软件注册</title></head>
 <body>

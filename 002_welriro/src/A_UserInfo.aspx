@@ -1,4 +1,4 @@
-<%@ Page Inherits="welriro.A_UserInfo_aspx" %>
+<%@ Page AutoEventWireup="false" Inherits="welriro.A_UserInfo_aspx" %>
 <html>
 <head><title>用户管理</title></head>
 <body>

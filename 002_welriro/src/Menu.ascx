@@ -1,4 +1,4 @@
-<%@ Control Inherits="welriro.a" %>
+<%@ Control AutoEventWireup="false" Inherits="welriro.a" %>
 <asp:Table id="tblUserLogin" runat="server" Width="100%">
 <asp:TableRow><asp:TableCell>
 <asp:Table id="UserLogin" runat="server">

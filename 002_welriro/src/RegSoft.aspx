@@ -1,4 +1,4 @@
-<%@ Page Inherits="welriro.RegSoft" %>
+<%@ Page AutoEventWireup="false" Inherits="welriro.RegSoft" %>
 <html>
 <head><title>软件注册</title></head>
 <body>

@@ -1,4 +1,4 @@
-<%@ Page Inherits="welriro.ZHXXTJ" %>
+<%@ Page AutoEventWireup="false" Inherits="welriro.ZHXXTJ" %>
 <html>
 <head><title>综合信息统计</title></head>
 <body>

@@ -1,4 +1,4 @@
-<%@ Control Inherits="welriro.buttom" %>
+<%@ Control AutoEventWireup="false" Inherits="welriro.buttom" %>
 <table id="k" runat="server" width="100%"><tr><td id="TD1" runat="server" align="center">
 <table id="TABLE1" runat="server">
 <tr><td align="center"><asp:Label id="lblDwmc" runat="server" /></td></tr>

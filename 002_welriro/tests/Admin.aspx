@@ -1,1 +1,1 @@
-<%@ Page Inherits="welriro.Tests.Admin" %>
+<%@ Page AutoEventWireup="false" Inherits="welriro.Tests.Admin" %>
