@@ -149,7 +149,7 @@ Public Class Jcj_List
 
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
-        If StartDate.Value > EndDate.Value Then
+        If CDate(StartDate.Value) > CDate(EndDate.Value) Then
             lblMSG.Text = "开始日期应该小于或等于结束日期"
             Exit Sub
         End If
