@@ -20,6 +20,7 @@ events {}
 http {
   include /etc/nginx/mime.types;
   access_log off;
+  charset utf-8;
   client_body_temp_path $tmp/body;
   fastcgi_temp_path $tmp/fastcgi;
   proxy_temp_path $tmp/proxy;
