@@ -51,6 +51,7 @@ Public Class AJDJB_List
 	Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 		If Not Page.IsPostBack Then
 			Session("SqlStr_AJ") = "Select  *  from AjDJB ORDER BY BASJ DESC"
+			Session("SqlStr_AJ_WHERE") = ""
 			DDLBind()
 			dgDataBind()
 			GetFLTJ()

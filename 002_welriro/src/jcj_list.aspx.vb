@@ -66,6 +66,7 @@ Public Class Jcj_List
         '在此处放置用户代码以初始化页面
         If Not Page.IsPostBack Then
             Session("SqlStr_JCJ") = "Select  *  from JCJDJB ORDER BY BJSJ DESC" '设置默认的sql语句
+            Session("SqlStr_JCJ_WHERE") = ""
             Call DDLBind() '下拉列表初始化
 
 

@@ -53,6 +53,8 @@ Public Class RegistersTests
         Assert.Contains("总记录数：2", Site.Post(KindList, Kind, "btnOK", "查询"))
         Assert.Contains("开始日期应该小于或等于结束日期", Site.Post("StartDate", "2026-10-2", "btnOK", "查询"))
         Assert.Contains("总记录数：15", Site.Post("btnAll", "全部"))
+        Site.Post(PersonBox, "甲", "StartDate", "2026-9-1", "btnOK", "查询")
+        Assert.Matches("<td>&nbsp;</td><td>15</td>", Site.Get(Page))
     End Sub
 
     <Theory>
