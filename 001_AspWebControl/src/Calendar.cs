@@ -65,8 +65,12 @@ namespace AspWebControl
         {
             // Returns false even when the posted value differs, so RaisePostDataChangedEvent is
             // never requested; a missing field yields null, which the Value getter then sees as
-            // unset.
+            // unset. In Time mode a chosen hour is joined with the minute select's ":mm" (":00"
+            // when blank), so the value parses as a time.
             string pPostedValue = (string)values[this.UniqueID];
+            string pMinute = values[this.UniqueID + "_Minute"];
+            if (this.CalendarMode == DatePickerMode.Time && pPostedValue != null && pPostedValue != "")
+                pPostedValue += (pMinute == null || pMinute == "") ? ":00" : pMinute;
             this.Value = pPostedValue;
 			return false;
         }
@@ -166,8 +170,8 @@ namespace AspWebControl
 				sb.Append("<table border=\"0\" cellspacing=\"0\" cellpadding=\"0\"");
 				sb.Append(" style=\"" + (this.Display ? "" : "display:none") + ";");
 				sb.Append("\">");
-				// In Time mode the hour select itself posts under UniqueID, so only the hour
-				// reaches Value; the minute select posts under its own suffixed name.
+				// In Time mode the hour select itself posts under UniqueID and the minute select
+				// under its own suffixed name; LoadPostData joins the two.
 				sb.Append("<tr><td><select" + (this.ReadOnly ? " disabled" : "") + " id=\"" + this.UniqueID + "\" name=\"" + this.UniqueID + "\" style=\"width:50px;\">");
 				// Starts at -1 to emit one blank option first, then hours 0 to 23.
 				for (int i = -1; i < 24; i++)

@@ -88,7 +88,11 @@ namespace AspWebControl.Tests
 			var time = new Calendar { CalendarMode = Calendar.DatePickerMode.Time };
 			Render(time);
 			time.LoadPostData("Cal", new NameValueCollection { { "Cal", "14" }, { "Cal_Minute", ":25" } });
-			Assert.Equal("14", time.Value);
+			var html = Render(time);
+			Assert.Contains("<option value=\"14\" selected>", html);
+			Assert.Contains("<option value=\":25\" selected>", html);
+			time.LoadPostData("Cal", new NameValueCollection { { "Cal", "9" }, { "Cal_Minute", "" } });
+			Assert.Contains("<option value=\"9\" selected>", Render(time));
 		}
 
 		[Fact]
