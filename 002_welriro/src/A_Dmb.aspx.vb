@@ -63,8 +63,8 @@ Public Class A_Dmb
     Private Sub lbDMB_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lbDMB.SelectedIndexChanged
         If lbDMB.SelectedIndex > -1 Then
             tbMC.Text = lbDMB.SelectedItem.Text
-            ' The ID is looked up by the entry's text. Add rejects a name that already exists,
-            ' which keeps the text usable as a lookup key.
+            ' The ID is looked up by the entry's text. Add and edit reject a name that already
+            ' exists, which keeps the text usable as a lookup key.
             Session("DM_ID") = MyDataAccess.GetDMID(Session("TableFile"), lbDMB.SelectedItem.Text)
         End If
     End Sub
@@ -148,7 +148,8 @@ Public Class A_Dmb
             Return
         End If
         Dim sql As String
-        ' The row removed is the one in DM_ID, and an empty name box is the only guard.
+        ' The row removed is the one named in the name box, and an empty name box is the only guard.
+        Session("DM_ID") = MyDataAccess.GetDMID(Session("TableFile"), tbMC.Text)
         sql = "DELETE FROM  " & Session("TableFile") & " WHERE ID=" & Session("DM_ID")
         If MyDataAccess.ExecuteSQL(sql) Then
             MyDataAccess.LBDataBind(lbDMB, "MC", Session("TableFile"))
@@ -182,6 +183,11 @@ Public Class A_Dmb
             Case "保存"
                 If tbMC.Text = "" Then
                     lblMSG.Text = "代码内容不能为空"
+                    Return
+                End If
+                ' A name that another entry already has is refused, as in Add.
+                If MyDataAccess.CheckRecdor(Session("TableFile"), "MC", tbMC.Text) And MyDataAccess.GetDMID(Session("TableFile"), tbMC.Text) <> Session("DM_ID") Then
+                    lblMSG.Text = "代码[" & tbMC.Text & "] 已经存在"
                     Return
                 End If
                 '保存数据库选择项信息

@@ -220,19 +220,25 @@ Public Class A_UserInfo_aspx
                     Response.Write("<script Language='JavaScript'>alert('用户帐号 " & JsStringEncode(tbUserBH.Text) & " 已存在，请换其它帐号！')</script>")
                     Exit Sub
                 End If
-                SaveSoftInfo()
+                If Not SaveSoftInfo() Then
+                    lblTitle.Text = "新登记失败！"
+                    Exit Sub
+                End If
                 PanelEdit.Visible = False
                 PanelList.Visible = True
                 lblTitle.Text = "新登记成功完成！"
             Case "EDIT" '操作类型是编辑
-                DgUpdate(Session("ID_User"))
+                If Not DgUpdate(Session("ID_User")) Then
+                    lblTitle.Text = "保存失败！"
+                    Exit Sub
+                End If
                 PanelList.Visible = True
                 PanelEdit.Visible = False
                 lblTitle.Text = "保存成功！"
             Case Else
                 Response.Redirect("A_Error.aspx?ErrorMSG=此页面过期，请重新登录！")
         End Select
-        ' This runs after both ADD and EDIT. The Case Else redirect stops before reaching it.
+        ' This runs after a successful ADD or EDIT. A failed save and the Case Else redirect stop before reaching it.
         dgDataBind()
     End Sub
 #End Region

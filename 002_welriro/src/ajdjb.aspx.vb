@@ -83,6 +83,7 @@ Public Class AJDJB_List
 		DACalls.Fill(ds, "AjDJB")
 		dgJCJList.DataSource = ds.Tables("AjDJB").DefaultView
 		dgJCJList.CurrentPageIndex = e.NewPageIndex
+		DDLGoPage.SelectedIndex = e.NewPageIndex
 		dgJCJList.DataBind()
 		ShowStats()
 	End Sub
@@ -144,6 +145,7 @@ Public Class AJDJB_List
 		Session("SqlStr_AJ_WHERE") += ") "
 
 		Session("SqlStr_AJ") += Session("SqlStr_AJ_WHERE") + " ORDER BY BASJ DESC"
+		dgJCJList.CurrentPageIndex = 0
 		dgDataBind()
 		GetFLTJ()
 	End Sub
@@ -159,6 +161,7 @@ Public Class AJDJB_List
 	Private Sub btnAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAll.Click
 		Session("SqlStr_AJ") = "Select  *  from AjDJB ORDER BY BASJ DESC"
 		Session("SqlStr_AJ_WHERE") = ""
+		dgJCJList.CurrentPageIndex = 0
 		dgDataBind()
 		GetFLTJ()
 	End Sub

@@ -111,6 +111,7 @@ Public Class Jcj_List
         MyAdapter.Fill(ds, "JCJDJB")
         dgJCJList.DataSource = ds.Tables("JCJDJB").DefaultView
         dgJCJList.CurrentPageIndex = e.NewPageIndex
+        DDLGoPage.SelectedIndex = e.NewPageIndex
 
         dgJCJList.DataBind()
         ShowStats()
@@ -190,6 +191,7 @@ Public Class Jcj_List
         Session("SqlStr_JCJ") = Session("SqlStr_JCJ") + Session("SqlStr_JCJ_WHERE") & " ORDER BY BJSJ DESC"
 
         '显示查询结果
+        dgJCJList.CurrentPageIndex = 0
         Call dgDataBind()
 
         '查询SQL语句组织
@@ -201,6 +203,7 @@ Public Class Jcj_List
         Session("SqlStr_JCJ") = "Select  *  from JCJDJB ORDER BY BJSJ DESC"
         Session("SqlStr_JCJ_WHERE") = ""
         '显示查询结果
+        dgJCJList.CurrentPageIndex = 0
         Call dgDataBind()
 
         '查询SQL语句组织

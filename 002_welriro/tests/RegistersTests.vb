@@ -43,6 +43,7 @@ Public Class RegistersTests
         Fill(Table, Time, Person, KindColumn, Kind)
         Site.Sql("INSERT INTO " & Table & " (" & Time & ") VALUES ('2026-08-31 23:00:00'), ('2026-10-01 00:00:00'), ('2026-10-01 08:00:00');")
         Site.Get(Page)
+        Site.PostBack("DDLGoPage", "", "DDLGoPage", "2")
         Dim Html As String = Site.Post("StartDate", "2026-9-1", "EndDate", "2026-10-1", "btnOK", "查询")
         Assert.DoesNotContain("开始日期应该小于或等于结束日期", Html)
         Assert.Contains("总记录数：13", Html)
