@@ -1,4 +1,4 @@
-<%@ Control AutoEventWireup="false" Inherits="welriro.a" %>
+<%@ Control AutoEventWireup="false" Inherits="welriro.Menu" %>
 <asp:Table id="tblUserLogin" runat="server" Width="100%">
 <asp:TableRow><asp:TableCell>
 <asp:Table id="UserLogin" runat="server">

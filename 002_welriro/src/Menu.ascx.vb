@@ -3,7 +3,7 @@ Imports System.Data.OleDb
 Imports System.Configuration
 Imports welriro.DataAccess
 
-Public Class a
+Public Class Menu
     Inherits System.Web.UI.UserControl
     Public OleDBStr As String = ConfigurationSettings.AppSettings("OleDBStr")
     Public MDB As String = ConfigurationSettings.AppSettings("MDB")
@@ -101,32 +101,32 @@ Public Class a
     End Sub
     Public Sub btnLogin_click(ByVal Obj As Object, ByVal e As System.EventArgs)
         Dim UserLoginCheck As Boolean = False
-        Dim PppLoginSQL As String
-        Dim PppLoginCmd As OleDbCommand
-        Dim PppLoginData As OleDbDataReader
+        Dim LoginSQL As String
+        Dim LoginCmd As OleDbCommand
+        Dim LoginData As OleDbDataReader
         If tbUserName.Text = "" Or tbPassword.Text = "" Then
             lblLogin.Text = "请输入用户名和密码"
             Exit Sub
         End If
-        PppLoginSQL = "Select UserBH,UserName,ZW,QX from UserList  WHERE (UserBH=? and UserPWD=?)"
-        PppLoginCmd = New OleDbCommand(PppLoginSQL, Conn)
-        PppLoginCmd.Parameters.Add(New OleDbParameter("@UserBH", CObj(Me.tbUserName.Text)))
-        PppLoginCmd.Parameters.Add(New OleDbParameter("@UserPWD", CObj(Me.tbPassword.Text)))
+        LoginSQL = "Select UserBH,UserName,ZW,QX from UserList  WHERE (UserBH=? and UserPWD=?)"
+        LoginCmd = New OleDbCommand(LoginSQL, Conn)
+        LoginCmd.Parameters.Add(New OleDbParameter("@UserBH", Me.tbUserName.Text))
+        LoginCmd.Parameters.Add(New OleDbParameter("@UserPWD", Me.tbPassword.Text))
         Conn.Open()
-        PppLoginData = PppLoginCmd.ExecuteReader
+        LoginData = LoginCmd.ExecuteReader
         Try
-            UserLoginCheck = PppLoginData.HasRows
+            UserLoginCheck = LoginData.HasRows
             If UserLoginCheck Then
-                PppLoginData.Read()
-                Session.Item("UserBH") = PppLoginData("UserBH")
-                Session.Item("UserName") = PppLoginData("UserName")
-                Session.Item("ZW") = PppLoginData("ZW")
-                Session.Item("QX") = PppLoginData("QX")
-                PppLoginData.Close()
+                LoginData.Read()
+                Session.Item("UserBH") = LoginData("UserBH")
+                Session.Item("UserName") = LoginData("UserName")
+                Session.Item("ZW") = LoginData("ZW")
+                Session.Item("QX") = LoginData("QX")
+                LoginData.Close()
                 Conn.Close()
             End If
         Finally
-            PppLoginData.Close()
+            LoginData.Close()
             Conn.Close()
         End Try
         If UserLoginCheck = True Then
