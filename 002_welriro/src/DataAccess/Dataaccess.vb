@@ -51,7 +51,7 @@ Namespace DataAccess
         ''' <summary>
         ''' Same as DDLDataBind, but for a ListBox.
         ''' </summary>
-        Public Sub LBDataBind(ByVal DDLName As ListBox, ByVal FiledName As String, ByVal TableName As String)
+        Public Sub LBDataBind(ByVal LBName As ListBox, ByVal FiledName As String, ByVal TableName As String)
             '===下拉列表读取数据======
             Dim myDA As New OleDbDataAdapter("Select " & FiledName & "  from  " & TableName, Conn)
             '建立数据源
@@ -59,15 +59,15 @@ Namespace DataAccess
             '填充数据源；结合selectcommand
             myDA.Fill(DDLds, TableName)
             '绑定数据源
-            DDLName.DataSource = DDLds.Tables(TableName).DefaultView
-            DDLName.DataBind()
+            LBName.DataSource = DDLds.Tables(TableName).DefaultView
+            LBName.DataBind()
             DDLds.Dispose()
         End Sub
         Public Sub dgDataBind(ByVal DgName As DataGrid, ByVal SQLSTR As String, ByVal TableName As String)
 
             Dim myds As New DataSet
-            Dim myDADies As New OleDbDataAdapter(SQLSTR, Conn)
-            myDADies.Fill(myds, TableName)
+            Dim myDA As New OleDbDataAdapter(SQLSTR, Conn)
+            myDA.Fill(myds, TableName)
             DgName.DataSource = myds.Tables(TableName).DefaultView
             DgName.DataBind()
             myds.Dispose()
@@ -75,8 +75,8 @@ Namespace DataAccess
         Public Sub dgDataBindFooter(ByVal DgName As DataGrid, ByVal SQLSTR As String, ByVal TableName As String, ByVal LblRecord As Label)
 
             Dim myds As New DataSet
-            Dim myDADies As New OleDbDataAdapter(SQLSTR, Conn)
-            myDADies.Fill(myds, TableName)
+            Dim myDA As New OleDbDataAdapter(SQLSTR, Conn)
+            myDA.Fill(myds, TableName)
             DgName.DataSource = myds.Tables(TableName).DefaultView
             ' The label shows the rows returned by SQLSTR, not the size of the whole table.
             LblRecord.Text = myds.Tables(TableName).Rows.Count.ToString
@@ -230,7 +230,7 @@ Namespace DataAccess
         Public Sub ShowStats(ByVal PGCount As Label, ByVal PGCur As Label, ByVal PGSize As Label, ByVal RecCount As Label, ByVal MyDataGrid As DataGrid, ByVal TableName As String)
             PGCount.Text = "  总页数： " & MyDataGrid.PageCount
             ' CurrentPageIndex is 0-based, so index 0 shows as page 1.
-            PGCur.Text = "，当前页： " & CInt(MyDataGrid.CurrentPageIndex + 1)
+            PGCur.Text = "，当前页： " & (MyDataGrid.CurrentPageIndex + 1)
             PGSize.Text = "，每页记录数： " & MyDataGrid.PageSize
             ' The total counts the whole table, not the rows bound to the grid.
             RecCount.Text = "，总记录数：" & GetRecdorCount(TableName)
