@@ -89,7 +89,7 @@ Public Class A_UserInfo_aspx
 #End Region
 
 #Region "保存一条记录"
-    Function SaveSoftInfo() As Boolean
+    Function SaveUserInfo() As Boolean
         Dim strSQL As String
         ' Quotes are doubled so the Access string literals can hold apostrophes.
         strSQL = " INSERT INTO UserList (UserBH,UserName,ZW)  VALUES ('" & tbUserBH.Text.Replace("'", "''") & "','" & tbUserName.Text.Replace("'", "''") & "','" & tbZW.Text.Replace("'", "''") & "')"
@@ -121,7 +121,7 @@ Public Class A_UserInfo_aspx
     Sub DeleteItem(ByVal ID As String)
         Dim strSQL As String
         strSQL = " DELETE FROM  UserList WHERE ID=" & ID
-        MyDataAccess.ExecuteSQL((strSQL))
+        MyDataAccess.ExecuteSQL(strSQL)
         MyDataAccess.DataGridDelItem(Mydg)
         dgDataBind()
     End Sub
@@ -132,7 +132,6 @@ Public Class A_UserInfo_aspx
         Dim Cmd As OleDb.OleDbCommand
         Dim DR As OleDb.OleDbDataReader
         Dim strSQL As String
-        Dim i As Integer
         strSQL = "Select  *   from UserList WHere ID=" & ID
         Cmd = New OleDb.OleDbCommand(strSQL, Conn)
         Conn.Open()
@@ -220,7 +219,7 @@ Public Class A_UserInfo_aspx
                     Response.Write("<script Language='JavaScript'>alert('用户帐号 " & JsStringEncode(tbUserBH.Text) & " 已存在，请换其它帐号！')</script>")
                     Exit Sub
                 End If
-                If Not SaveSoftInfo() Then
+                If Not SaveUserInfo() Then
                     lblTitle.Text = "新登记失败！"
                     Exit Sub
                 End If
@@ -300,9 +299,7 @@ Public Class A_UserInfo_aspx
         If e.Item.ItemIndex = -1 Then
 
         Else
-            Dim pagenumber As Integer
-            pagenumber = e.Item.ItemIndex + 1
-            e.Item.Cells(0).Text = pagenumber.ToString
+            e.Item.Cells(0).Text = (e.Item.ItemIndex + 1).ToString
         End If
     End Sub
 
@@ -322,9 +319,6 @@ Public Class A_UserInfo_aspx
         ' Session keys ignore case, so this reads the value stored as "SqlStr_UserList".
         If Session("SQLSTR_UserList") Is Nothing Then Response.Redirect("A_Error.aspx?ErrorMSG=页面过期，请重新登录！")
 
-        Dim da As OleDb.OleDbDataAdapter
-        da = New OleDb.OleDbDataAdapter(Session("SQLSTR_UserList"), Conn)
-
         ' The page list shows 1-based numbers, but CurrentPageIndex is 0-based. Choosing "3" sets
         ' the index to 2.
         Mydg.CurrentPageIndex = CDbl(DDLGoPage.SelectedItem.Text) - 1
@@ -335,9 +329,6 @@ Public Class A_UserInfo_aspx
     '分页
     Sub dgChange(ByVal obj As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs)
         If Session("SQLSTR_UserList") Is Nothing Then Response.Redirect("A_Error.aspx?ErrorMSG=页面过期，请重新登录！")
-
-        Dim da As OleDb.OleDbDataAdapter
-        da = New OleDb.OleDbDataAdapter(Session("SQLSTR_UserList"), Conn)
         Mydg.CurrentPageIndex = e.NewPageIndex
         dgDataBind()
     End Sub
