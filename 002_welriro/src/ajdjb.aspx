@@ -12,7 +12,7 @@
 <tr><td>处理情况</td><td><asp:DropDownList id="ddlCJJG" runat="server" DataTextField="MC" /></td><td>处警人</td><td><asp:DropDownList id="ddlCJR" runat="server" DataTextField="UserName" /></td></tr>
 <tr><td id="TD3" runat="server" colspan="4"><asp:Button id="btnOK" runat="server" Text="查询" /> <asp:Button id="btnAll" runat="server" Text="全部" /> <asp:Label id="lblMSG" runat="server" ForeColor="Red" /></td></tr>
 </table>
-<asp:DataGrid id="dgJCJList" runat="server" AutoGenerateColumns="false" AllowPaging="true" PageSize="10" PagerStyle-Mode="NumericPages" OnPageIndexChanged="dgJCJListChange" OnItemDataBound="dgJCJListOnItemCreated">
+<asp:DataGrid id="dgJCJList" runat="server" AutoGenerateColumns="false" AllowPaging="true" PageSize="10" PagerStyle-Mode="NumericPages" OnPageIndexChanged="dgJCJListChange" OnItemDataBound="dgJCJListOnItemDataBound">
 <Columns>
 <asp:BoundColumn DataField="BASJ" HeaderText="报案时间" DataFormatString="{0:yyyy-MM-dd HH:mm}" />
 <asp:BoundColumn DataField="BAR" HeaderText="报案人" />

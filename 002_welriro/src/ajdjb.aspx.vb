@@ -58,8 +58,8 @@ Public Class AJDJB_List
 		End If
 	End Sub
 	Sub dgDataBind()
-		Dim DACalls As New System.Data.OleDb.OleDbDataAdapter(Session("SqlStr_AJ"), Conn)
-		DACalls.Fill(ds, "AjDJB")
+		Dim MyAdapter As New System.Data.OleDb.OleDbDataAdapter(Session("SqlStr_AJ"), Conn)
+		MyAdapter.Fill(ds, "AjDJB")
 		dgJCJList.DataSource = ds.Tables("AjDJB").DefaultView
 		MyDataAccess.DataGridDelItem(dgJCJList)
 		dgJCJList.DataBind()
@@ -79,8 +79,8 @@ Public Class AJDJB_List
 		ddlCJR.Items.Insert(0, "不限")
 	End Sub
 	Sub dgJCJListChange(ByVal obj As System.Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs)
-		Dim DACalls As New System.Data.OleDb.OleDbDataAdapter(Session("SqlStr_AJ"), Conn)
-		DACalls.Fill(ds, "AjDJB")
+		Dim MyAdapter As New System.Data.OleDb.OleDbDataAdapter(Session("SqlStr_AJ"), Conn)
+		MyAdapter.Fill(ds, "AjDJB")
 		dgJCJList.DataSource = ds.Tables("AjDJB").DefaultView
 		dgJCJList.CurrentPageIndex = e.NewPageIndex
 		DDLGoPage.SelectedIndex = e.NewPageIndex
@@ -101,7 +101,7 @@ Public Class AJDJB_List
 			DDLGoPage.Items.Add(New ListItem(I.ToString(), I.ToString()))
 		Next
 	End Sub
-	Sub dgJCJListOnItemCreated(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs)
+	Sub dgJCJListOnItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs)
 		If e.Item.ItemIndex > -1 Then
 			If e.Item.Cells(5).Text.Length > 10 Then
 				e.Item.Cells(5).Text = e.Item.Cells(5).Text.Substring(0, 10) + " ..."
@@ -167,8 +167,8 @@ Public Class AJDJB_List
 	End Sub
 
 	Private Sub DDLGoPage_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DDLGoPage.SelectedIndexChanged
-		Dim DACalls As New System.Data.OleDb.OleDbDataAdapter(Session("SqlStr_AJ"), Conn)
-		DACalls.Fill(ds, "AjDJB")
+		Dim MyAdapter As New System.Data.OleDb.OleDbDataAdapter(Session("SqlStr_AJ"), Conn)
+		MyAdapter.Fill(ds, "AjDJB")
 		dgJCJList.DataSource = ds.Tables("AjDJB").DefaultView
 		dgJCJList.CurrentPageIndex = CType(DDLGoPage.SelectedItem.Text, Double) - 1
 		dgJCJList.DataBind()

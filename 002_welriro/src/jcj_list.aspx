@@ -12,7 +12,7 @@
 <tr><td>处警人</td><td><asp:DropDownList id="ddlCJR" runat="server" DataTextField="UserName" /></td>
 <td id="TD3" runat="server" colspan="2"><asp:Button id="btnOK" runat="server" Text="查询" /> <asp:Button id="btnAll" runat="server" Text="全部" /> <asp:Label id="lblMSG" runat="server" ForeColor="Red" /></td></tr>
 </table>
-<asp:DataGrid id="dgJCJList" runat="server" AutoGenerateColumns="false" AllowPaging="true" PageSize="10" PagerStyle-Mode="NumericPages" OnPageIndexChanged="dgJCJListChange" OnItemDataBound="dgJCJListOnItemCreated">
+<asp:DataGrid id="dgJCJList" runat="server" AutoGenerateColumns="false" AllowPaging="true" PageSize="10" PagerStyle-Mode="NumericPages" OnPageIndexChanged="dgJCJListChange" OnItemDataBound="dgJCJListOnItemDataBound">
 <Columns>
 <asp:BoundColumn DataField="BJSJ" HeaderText="报警时间" DataFormatString="{0:yyyy-MM-dd HH:mm}" />
 <asp:BoundColumn DataField="BJR" HeaderText="报警人" />

@@ -134,7 +134,7 @@ Public Class Jcj_List
         Next
     End Sub
 
-    Public Sub dgJCJListOnItemCreated(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) '控件中的数据过长的时候显示省略号
+    Public Sub dgJCJListOnItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) '控件中的数据过长的时候显示省略号
         If e.Item.ItemIndex > -1 Then
 
 
