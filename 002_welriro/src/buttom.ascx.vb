@@ -34,7 +34,6 @@ Public Class buttom
         Dim OleDBStr As String = ConfigurationSettings.AppSettings("OleDBStr")
         Dim MDB As String = ConfigurationSettings.AppSettings("MDB")
         Dim Conn As New OleDb.OleDbConnection(OleDBStr & Server.MapPath(MDB))
-        Dim DefaultTableExists As Boolean = False
 
 
         Dim SQLstr As String = "Select * FROM DWXX "
@@ -42,9 +41,8 @@ Public Class buttom
         Conn.Open()
         Dim MyDr As OleDbDataReader = Mycm.ExecuteReader
         Try
-            DefaultTableExists = MyDr.HasRows
             ' With no DWXX row the labels keep whatever text they already had.
-            If DefaultTableExists Then
+            If MyDr.HasRows Then
                 MyDr.Read()
                 lblDwmc.Text = MyDr.Item("DWMC").ToString
                 lblTXDZ.Text = MyDr.Item("TXDZ").ToString
