@@ -67,7 +67,7 @@ namespace AspWebControl
             // never requested; a missing field yields null, which the Value getter then sees as
             // unset. In Time mode a chosen hour is joined with the minute select's ":mm" (":00"
             // when blank), so the value parses as a time.
-            string pPostedValue = (string)values[this.UniqueID];
+            string pPostedValue = values[this.UniqueID];
             string pMinute = values[this.UniqueID + "_Minute"];
             if (this.CalendarMode == DatePickerMode.Time && pPostedValue != null && pPostedValue != "")
                 pPostedValue += (pMinute == null || pMinute == "") ? ":00" : pMinute;
@@ -93,8 +93,7 @@ namespace AspWebControl
 		protected override void Render(HtmlTextWriter output)
         {
 			System.Text.StringBuilder	sb		= new System.Text.StringBuilder();
-			DatePickerMode				pMode	= DatePickerMode.Date;
-			pMode			=	this.CalendarMode;
+			DatePickerMode				pMode	=	this.CalendarMode;
 			string						year	=	"";
 			string						month	=	"";
 			string						day		=	"";
@@ -150,7 +149,6 @@ namespace AspWebControl
 				sb.Append("<input" + (this.ReadOnly ? " disabled" : "") + " id=\"" + this.UniqueID + "_month\" name=\"" + this.UniqueID + "_month\" class=DPMonth type=text value=\"" + month + "\" size=2 maxlength=2 onfocus=\"return dp_focus('month');\"  onkeypress=\"return KeyFilter('number');\" onkeydown=\"return dp_keyDown('month');\" onchange=\"dp_change();\" onblur=\"dp_blur();\">\n");
 				sb.Append("<span class='DPSpan'>-</span>");
 				sb.Append("<input" + (this.ReadOnly ? " disabled" : "") + " id=\"" + this.UniqueID + "_day\" name=\"" + this.UniqueID + "_day\" class=DPDay type=text value=\"" + day + "\" size=2 maxlength=2 onfocus=\"return dp_focus('day');\"  onkeypress=\"return KeyFilter('number');\" onkeydown=\"return dp_keyDown('day');\" onchange=\"dp_change();\" onblur=\"dp_blur();\">\n");
-				sb.Append("");
 				if((pMode & DatePickerMode.Time) == DatePickerMode.Time)
 				{
 					sb.Append("<span class='DPSpan'> </span>");
